@@ -37,6 +37,8 @@ namespace Autoupdate_Client.Dialog
             //prepare download
             try
             {
+                //Mono would run the WebClient events on the first Windows Forms thread rather than on this dialog's
+                System.Threading.SynchronizationContext.SetSynchronizationContext(new DialogSynchronizationContext(this));
                 WebClient webClient = new WebClient();
                 downloadedPath = Path.GetTempPath() + Helper.GetFileName(downloadUrl);
                 webClient.DownloadProgressChanged += new DownloadProgressChangedEventHandler(OnDownloadProgressChanged);
@@ -75,7 +77,7 @@ namespace Autoupdate_Client.Dialog
                     lblStatus.Text = "กำลังเตรียมการติดตั้ง...";
 
                     //execute new msi
-                    String arguments = String.Format(@"/i ""{0}""INSTALLDIR=""{1}""", downloadedPath, installLocation);
+                    String arguments = String.Format(@"/i ""{0}"" INSTALLDIR=""{1}""", downloadedPath, installLocation);
 
                     //triggers UAC
                     updateProcess = new System.Diagnostics.Process();
@@ -118,6 +120,21 @@ namespace Autoupdate_Client.Dialog
             finally
             {
                 Close();
+            }
+        }
+
+        private class DialogSynchronizationContext : System.Threading.SynchronizationContext
+        {
+            private Control dialog;
+
+            public DialogSynchronizationContext(Control dialog)
+            {
+                this.dialog = dialog;
+            }
+
+            public override void Post(System.Threading.SendOrPostCallback d, object state)
+            {
+                dialog.BeginInvoke(d, state);
             }
         }
     }
