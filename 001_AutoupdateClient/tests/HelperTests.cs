@@ -5,8 +5,6 @@ using System.Text;
 using System.Threading;
 using Xunit;
 
-using Autoupdate_Client;
-
 namespace Autoupdate_Client.Tests
 {
     public class HelperTests
@@ -111,14 +109,14 @@ namespace Autoupdate_Client.Tests
         {
             int requests = 0;
             String baseUrl;
-            using (Listen(context => { requests++; Write(context, "<item><version>0.0.0.1</version><url>http://127.0.0.1/Setup.msi</url></item>"); }, out baseUrl))
+            using (Listen(context => { requests++; ServeVersion(context); }, out baseUrl))
             {
                 Helper.DataConfig.WriteDataConfig(Helper.GetInstalledVersion(), DateTime.Now);
-                Assert.False(AutoUpdateHelper.CheckUpdate(baseUrl + "version.xml", "/tmp/install", "Launcher.exe"));
+                Assert.False(AutoUpdateHelper.CheckUpdate(baseUrl + "0.0.0.1.xml", "/tmp/install", "Launcher.exe"));
                 Assert.Equal(0, requests);
 
                 Helper.DataConfig.WriteDataConfig(Helper.GetInstalledVersion(), DateTime.Now.AddDays(-1));
-                Assert.False(AutoUpdateHelper.CheckUpdate(baseUrl + "version.xml", "/tmp/install", "Launcher.exe"));
+                Assert.False(AutoUpdateHelper.CheckUpdate(baseUrl + "0.0.0.1.xml", "/tmp/install", "Launcher.exe"));
                 Assert.Equal(1, requests);
             }
         }
