@@ -62,30 +62,33 @@ namespace Autoupdate_Client
                 request.Method = "HEAD";
                 request.AllowAutoRedirect = false;
                 //Get the response
-                HttpWebResponse response = (HttpWebResponse)request.GetResponse();
-                // Did we get redirected?
-                if (response.StatusCode.Equals(HttpStatusCode.Found) || response.StatusCode.Equals(HttpStatusCode.Moved) || response.StatusCode.Equals(HttpStatusCode.Redirect) || response.StatusCode.Equals(HttpStatusCode.MovedPermanently))
+                using (HttpWebResponse response = (HttpWebResponse)request.GetResponse())
                 {
-                    // If the response URL is different from the request URL, it's a redirect
-                    if (response.Headers["Location"] != null)
+                    // Did we get redirected?
+                    if (response.StatusCode.Equals(HttpStatusCode.Found) || response.StatusCode.Equals(HttpStatusCode.Moved) || response.StatusCode.Equals(HttpStatusCode.Redirect) || response.StatusCode.Equals(HttpStatusCode.MovedPermanently))
                     {
-                        FileName = GetFileName(response.Headers["Location"]);
-                        return FileName;
-                    }
-                }
-                // Check the ContentDisposition
-                if (response.Headers["content-disposition"] != null)
-                {
-                    var contentDisposition = response.Headers["content-disposition"];
-                    if (!string.IsNullOrEmpty(contentDisposition))
-                    {
-                        int lastIndexOfSlash = contentDisposition.IndexOf("filename=", StringComparison.CurrentCultureIgnoreCase);
-                        if (lastIndexOfSlash >= 0)
-                            FileName = contentDisposition.Substring(lastIndexOfSlash + "filename=".Length);
-
-                        if (FileName.StartsWith("\"") && FileName.EndsWith("\""))
+                        // If the response URL is different from the request URL, it's a redirect
+                        if (response.Headers["Location"] != null)
                         {
-                            FileName = FileName.Substring(1, FileName.Length - 2);
+                            FileName = GetFileName(response.Headers["Location"]);
+                            return FileName;
+                        }
+                    }
+                    // Check the ContentDisposition
+                    if (response.Headers["content-disposition"] != null)
+                    {
+                        var contentDisposition = response.Headers["content-disposition"];
+                        if (!string.IsNullOrEmpty(contentDisposition))
+                        {
+                            int lastIndexOfSlash = contentDisposition.IndexOf("filename=", StringComparison.CurrentCultureIgnoreCase);
+                            if (lastIndexOfSlash >= 0)
+                                FileName = contentDisposition.Substring(lastIndexOfSlash + "filename=".Length).Split(';')[0].Trim();
+
+                            if (FileName.StartsWith("\"") && FileName.EndsWith("\""))
+                            {
+                                FileName = FileName.Substring(1, FileName.Length - 2);
+                            }
+                            FileName = Path.GetFileName(FileName);
                         }
                     }
                 }

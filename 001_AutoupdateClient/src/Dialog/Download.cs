@@ -72,7 +72,7 @@ namespace Autoupdate_Client.Dialog
         {
             try
             {
-                if (File.Exists(downloadedPath) && (new System.IO.FileInfo(downloadedPath)).Length > 0)
+                if (e.Error == null && !e.Cancelled && File.Exists(downloadedPath) && (new System.IO.FileInfo(downloadedPath)).Length > 0)
                 {
                     lblStatus.Text = "กำลังเตรียมการติดตั้ง...";
 
