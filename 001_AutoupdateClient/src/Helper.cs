@@ -25,7 +25,7 @@ namespace Autoupdate_Client
             XmlDocument doc = new XmlDocument();
             HttpWebRequest request = (HttpWebRequest)WebRequest.Create(checkUrl);
             request.Timeout = 4000;
-            using (Stream stream = (request.GetResponse() as HttpWebResponse).GetResponseStream())
+            using (Stream stream = request.GetResponse().GetResponseStream())
             {
                 XmlTextReader reader = new XmlTextReader(stream);
                 reader.DtdProcessing = DtdProcessing.Ignore;
@@ -57,7 +57,7 @@ namespace Autoupdate_Client
             String FileName = String.Empty;
             try
             {
-                System.Net.HttpWebRequest request = (System.Net.HttpWebRequest)WebRequest.Create(url);
+                HttpWebRequest request = (HttpWebRequest)WebRequest.Create(url);
                 request.CachePolicy = new HttpRequestCachePolicy(HttpRequestCacheLevel.NoCacheNoStore);
                 request.Method = "HEAD";
                 request.AllowAutoRedirect = false;
@@ -109,7 +109,7 @@ namespace Autoupdate_Client
 
         public static String GetInstalledVersion()
         {
-            Assembly assembly = System.Reflection.Assembly.GetEntryAssembly();
+            Assembly assembly = Assembly.GetEntryAssembly();
             if(assembly != null)
             {
                 return assembly.GetName().Version.ToString();
@@ -194,10 +194,8 @@ namespace Autoupdate_Client
                             DataUserConfig config = new DataUserConfig();
                             using (var reader = new BinaryReader(fs))
                             {
-                                String readVersion = reader.ReadString();
-                                DateTime readLastSkipUpdate = DateTime.FromBinary(reader.ReadInt64());
-                                config.Version = readVersion;
-                                config.LastSkipUpdate = readLastSkipUpdate;
+                                config.Version = reader.ReadString();
+                                config.LastSkipUpdate = DateTime.FromBinary(reader.ReadInt64());
                             }
                             version = config.Version;
                             lastSkipUpdate = config.LastSkipUpdate;
