@@ -80,9 +80,9 @@ namespace Autoupdate_Client
                         var contentDisposition = response.Headers["content-disposition"];
                         if (!string.IsNullOrEmpty(contentDisposition))
                         {
-                            int lastIndexOfSlash = contentDisposition.IndexOf("filename=", StringComparison.CurrentCultureIgnoreCase);
-                            if (lastIndexOfSlash >= 0)
-                                FileName = contentDisposition.Substring(lastIndexOfSlash + "filename=".Length).Split(';')[0].Trim();
+                            int fileNameIndex = contentDisposition.IndexOf("filename=", StringComparison.CurrentCultureIgnoreCase);
+                            if (fileNameIndex >= 0)
+                                FileName = contentDisposition.Substring(fileNameIndex + "filename=".Length).Split(';')[0].Trim();
 
                             if (FileName.StartsWith("\"") && FileName.EndsWith("\""))
                             {
@@ -131,7 +131,7 @@ namespace Autoupdate_Client
             public static String GetAppDataPath(String suffix)
             {
                 //get path
-                String appDataDir = "";
+                String appDataPath = "";
                 try
                 {
                     String dir = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + @"/CYVORIA";
@@ -144,22 +144,22 @@ namespace Autoupdate_Client
                     {
                         Directory.CreateDirectory(dir);
                     }
-                    appDataDir = dir + @"/GovAMI_Launcher." + suffix;
+                    appDataPath = dir + @"/GovAMI_Launcher." + suffix;
                 }
                 catch (Exception)
                 {
                 }
-                return appDataDir;
+                return appDataPath;
             }
 
             public static void WriteDataConfig(String version, DateTime lastSkipUpdate)
             {
-                var appDataDir = GetAppDataPath(_FileSuffixName);
+                var appDataPath = GetAppDataPath(_FileSuffixName);
 
                 //write
                 try
                 {
-                    using (FileStream fs = new FileStream(appDataDir, FileMode.Create, FileAccess.Write))
+                    using (FileStream fs = new FileStream(appDataPath, FileMode.Create, FileAccess.Write))
                     {
                         DataUserConfig config = new DataUserConfig();
                         config.Version = version;
@@ -182,14 +182,14 @@ namespace Autoupdate_Client
                 version = "";
                 lastSkipUpdate = DateTime.MinValue;
 
-                var appDataDir = GetAppDataPath(_FileSuffixName);
+                var appDataPath = GetAppDataPath(_FileSuffixName);
 
                 //read
-                if (File.Exists(appDataDir))
+                if (File.Exists(appDataPath))
                 {
                     try
                     {
-                        using (FileStream fs = new FileStream(appDataDir, FileMode.Open, FileAccess.Read))
+                        using (FileStream fs = new FileStream(appDataPath, FileMode.Open, FileAccess.Read))
                         {
                             DataUserConfig config = new DataUserConfig();
                             using (var reader = new BinaryReader(fs))
