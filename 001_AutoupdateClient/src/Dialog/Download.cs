@@ -17,7 +17,7 @@ namespace Autoupdate_Client.Dialog
         private String downloadedPath { get; set; }
         private System.Windows.Forms.Timer updateTimer { get; set; }
         private int updateTimeCount { get; set; }
-        private System.Diagnostics.Process updateProcess { get; set; }
+        private Process updateProcess { get; set; }
 
         private Form msgForm { get; set; }
 
@@ -72,7 +72,7 @@ namespace Autoupdate_Client.Dialog
         {
             try
             {
-                if (e.Error == null && !e.Cancelled && File.Exists(downloadedPath) && (new System.IO.FileInfo(downloadedPath)).Length > 0)
+                if (e.Error == null && !e.Cancelled && File.Exists(downloadedPath) && new FileInfo(downloadedPath).Length > 0)
                 {
                     lblStatus.Text = "กำลังเตรียมการติดตั้ง...";
 
@@ -80,8 +80,8 @@ namespace Autoupdate_Client.Dialog
                     String arguments = String.Format(@"/i ""{0}"" INSTALLDIR=""{1}""", downloadedPath, installLocation);
 
                     //triggers UAC
-                    updateProcess = new System.Diagnostics.Process();
-                    updateProcess.StartInfo = new System.Diagnostics.ProcessStartInfo()
+                    updateProcess = new Process();
+                    updateProcess.StartInfo = new ProcessStartInfo()
                     {
                         Verb = "runas",
                         CreateNoWindow = true,
